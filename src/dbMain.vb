@@ -13,16 +13,18 @@ Public Class dbMain
     Dim newDbBackupFile As String = ""
     Dim haveOldDB As Boolean = False
     Dim cnvMsg As String = "Convecto DB Conversion"
+    ' C:\ProgramData\TorvaRen Systems\Convecto on Windows; the database, its backups and resetDb's files are here.
+    Dim cnvDataDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "TorvaRen Systems", "Convecto")
     ''' <summary>
     ''' Must name the same file as the Data Source in newDbConnectionString, and resetDb expects
     ''' this file name in the directory it uses. The backups copy this path while all inserts go
     ''' through the connection string.
     ''' </summary>
-    Dim cnv3_DataDB As String = "C:\ProgramData\TorvaRen Systems\Convecto\cnvSQLDB.mxdb"
+    Dim cnv3_DataDB As String = Path.Combine(cnvDataDir, "cnvSQLDB.mxdb")
     Dim cnvBkUpStr As String = ""
     Dim oldDbFileName As String = ""
     Dim oldDbConnectionString As New OleDbConnectionStringBuilder
-    Dim newDbConnectionString As String = "Data Source =C:\ProgramData\TorvaRen Systems\Convecto\cnvSQLDB.mxdb; Version =3;"
+    Dim newDbConnectionString As String = "Data Source =" + cnv3_DataDB + "; Version =3;"
 
     Dim oldDbConn As New OleDbConnection()
     Dim oldTmpDS As New DataSet
@@ -78,10 +80,10 @@ Public Class dbMain
             'tag the copy of the new db
             ProgressBar.Visible = True
             ' This name uses a two-digit year and a dash, so it never collides with backFileStr.
-            cnvBkUpStr = "C:\ProgramData\TorvaRen Systems\Convecto\sql_backup\cnvDbPreUpdateBkUp" _
+            cnvBkUpStr = Path.Combine(cnvDataDir, "sql_backup", "cnvDbPreUpdateBkUp") _
                          + (Format(Now(), "MMddyy")) + "-" + Format(Now(), "HHmm") + ".bak"
 
-            backFileStr = "C:\ProgramData\TorvaRen Systems\Convecto\sql_backup\cnvSQLDB.mxdb.update." _
+            backFileStr = Path.Combine(cnvDataDir, "sql_backup", "cnvSQLDB.mxdb.update.") _
                 + dateTimeNow
             ' Both copies are taken before getOldDbData runs, because each convert call first
             ' deletes all rows of its target table. The True argument overwrites a copy made in
@@ -241,7 +243,7 @@ Public Class dbMain
         Dim tmpFName As String
         curDir = Microsoft.VisualBasic.FileIO.FileSystem.CurrentDirectory
 
-        tmpFName = "C:\ProgramData\TorvaRen Systems\Convecto\tempDb.file"
+        tmpFName = Path.Combine(cnvDataDir, "tempDb.file")
         ' The backup is copied to a temp file and then renamed into place, so newDbBackupFile
         ' itself stays untouched until the swap has worked.
         Try
@@ -250,7 +252,7 @@ Public Class dbMain
             ' RenameFile and DeleteFile resolve the bare file names below against the current
             ' directory, so it must point at the database folder first. It is put back after the
             ' delete.
-            Microsoft.VisualBasic.FileIO.FileSystem.CurrentDirectory = "C:\ProgramData\TorvaRen Systems\Convecto"
+            Microsoft.VisualBasic.FileIO.FileSystem.CurrentDirectory = cnvDataDir
 
             'rename the new DB and the temp DB file
             Microsoft.VisualBasic.FileIO.FileSystem.RenameFile("cnvSQLDB.mxdb", "oldDB_Renamed.mxdb")
@@ -310,13 +312,15 @@ Public Class dbMain
         Dim newMsg As String = ""
         If clearDataTable("cnvData") Then
             Try
+                conn.Open()
                 Using conn
                     With cmd
                         'By default, command type is 'Text'
+                        .Connection = conn
                         .CommandType = CommandType.Text
                         While dr.Read
-                            sqlstr = "INSERT INTO cnvData (themeCode, idCode, SeqNum, subSeq, fLookup1, fLookup2, fDate, numValue, tFld1, Searchkey, Notes, Notes2"
-                            sqlstr += "VALUES (@01, @02, @03, @04, @05, @06, @07, @08, @09, @10, @11)"
+                            sqlstr = "INSERT INTO cnvData (themeCode, idCode, SeqNum, subSeq, fLookup1, fLookup2, fDate, numValue, tFld1, Searchkey, Notes, Notes2)"
+                            sqlstr += " VALUES (@01, @02, @03, @04, @05, @06, @07, @08, @09, @10, @11, @12)"
                             .Parameters.Clear()
                             .CommandText = sqlstr
                             .Parameters.AddWithValue("@01", dr.Item(0))
@@ -330,6 +334,7 @@ Public Class dbMain
                             .Parameters.AddWithValue("@09", dr.Item(8).ToString)
                             .Parameters.AddWithValue("@10", dr.Item(9).ToString)
                             .Parameters.AddWithValue("@11", dr.Item(10).ToString)
+                            .Parameters.AddWithValue("@12", dr.Item(11).ToString)
                             .ExecuteNonQuery()
                         End While
 
@@ -344,9 +349,6 @@ Public Class dbMain
         Else
             fail = "Error removing existing data in the main cnvData table."
             MsgBox(fail, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, cnvMsg)
-        End If
-        If conn.State = ConnectionState.Open Then
-            conn.Close()
         End If
         Return success
 
@@ -399,9 +401,6 @@ Public Class dbMain
             fail = "Error removing existing data in the main lookupData1 table."
             MsgBox(fail, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, cnvMsg)
         End If
-        If conn.State = ConnectionState.Open Then
-            conn.Close()
-        End If
         Return success
     End Function
 
@@ -441,9 +440,6 @@ Public Class dbMain
             fail = "Error removing existing data in the main lookupData2 table."
             MsgBox(fail, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, cnvMsg)
         End If
-        If conn.State = ConnectionState.Open Then
-            conn.Close()
-        End If
         Return success
     End Function
 
@@ -477,8 +473,8 @@ Public Class dbMain
                             .Parameters.AddWithValue("@09", dr.Item(8))
                             .Parameters.AddWithValue("@10", dr.Item(9).ToString)
                             .Parameters.AddWithValue("@11", dr.Item(10).ToString)
-                            .Parameters.AddWithValue("@12", dr.Item(10).ToString)
-                            .Parameters.AddWithValue("@13", dr.Item(11).ToString)
+                            .Parameters.AddWithValue("@12", dr.Item(11).ToString)
+                            .Parameters.AddWithValue("@13", dr.Item(12).ToString)
                             .ExecuteNonQuery()
                         End While
                     End With
@@ -492,9 +488,6 @@ Public Class dbMain
         Else 'clear error
             fail = "Error removing existing data in the main sampleData table."
             MsgBox(fail, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, cnvMsg)
-        End If
-        If conn.State = ConnectionState.Open Then
-            conn.Close()
         End If
         Return success
     End Function
@@ -547,9 +540,6 @@ Public Class dbMain
             fail = "Error removing existing data in the main theme table."
             MsgBox(fail, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, cnvMsg)
         End If
-        If conn.State = ConnectionState.Open Then
-            conn.Close()
-        End If
         Return success
     End Function
 
@@ -583,10 +573,10 @@ Public Class dbMain
                             .Parameters.AddWithValue("@09", dr.Item(8).ToString)
                             .Parameters.AddWithValue("@10", dr.Item(9).ToString)
                             .Parameters.AddWithValue("@11", dr.Item(10).ToString)
-                            .Parameters.AddWithValue("@12", dr.Item(10).ToString)
-                            .Parameters.AddWithValue("@13", dr.Item(10).ToString)
-                            .Parameters.AddWithValue("@14", dr.Item(10).ToString)
-                            .Parameters.AddWithValue("@15", dr.Item(10).ToString)
+                            .Parameters.AddWithValue("@12", dr.Item(11).ToString)
+                            .Parameters.AddWithValue("@13", dr.Item(12).ToString)
+                            .Parameters.AddWithValue("@14", dr.Item(13).ToString)
+                            .Parameters.AddWithValue("@15", dr.Item(14).ToString)
                             .ExecuteNonQuery()
                         End While
                     End With
@@ -600,9 +590,6 @@ Public Class dbMain
         Else 'clear error
             fail = "Error removing existing data in the main ThemeColNames table."
             MsgBox(fail, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, cnvMsg)
-        End If
-        If conn.State = ConnectionState.Open Then
-            conn.Close()
         End If
         Return success
     End Function
@@ -643,9 +630,6 @@ Public Class dbMain
             fail = "Error removing existing data in the main themeLookup table."
             MsgBox(fail, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, cnvMsg)
         End If
-        If conn.State = ConnectionState.Open Then
-            conn.Close()
-        End If
         Return success
     End Function
 
@@ -684,9 +668,6 @@ Public Class dbMain
         Else 'clear error
             fail = "Error removing existing data in the main themeLookup2 table."
             MsgBox(fail, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, cnvMsg)
-        End If
-        If conn.State = ConnectionState.Open Then
-            conn.Close()
         End If
         Return success
     End Function
@@ -729,9 +710,6 @@ Public Class dbMain
         Else 'clear error
             fail = "Error removing existing data in the main themeNotes table."
             MsgBox(fail, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, cnvMsg)
-        End If
-        If conn.State = ConnectionState.Open Then
-            conn.Close()
         End If
         Return success
     End Function
@@ -794,9 +772,6 @@ Public Class dbMain
         End Try
 
 
-        If conn.State = ConnectionState.Open Then
-            conn.Close()
-        End If
         Return success
 
 
