@@ -231,7 +231,7 @@ Public Class dbMain
 
     ''' <summary>
     ''' Puts the copy taken before conversion back in place of the new database. Returns True only
-    ''' if every step below completed; errors are not shown to the user.
+    ''' if every step below completed; an error is shown to the user with the backup copy's path.
     ''' </summary>
     Function resetDb() As Boolean
         'Previous version of this just copied the older version of the file.
@@ -251,7 +251,7 @@ Public Class dbMain
             Microsoft.VisualBasic.FileIO.FileSystem.CopyFile(newDbBackupFile, tmpFName, True)
             ' RenameFile and DeleteFile resolve the bare file names below against the current
             ' directory, so it must point at the database folder first. It is put back after the
-            ' delete.
+            ' delete, or on an error.
             Microsoft.VisualBasic.FileIO.FileSystem.CurrentDirectory = cnvDataDir
 
             'rename the new DB and the temp DB file
@@ -274,6 +274,9 @@ Public Class dbMain
 
             success = True
         Catch e1 As Exception
+            Microsoft.VisualBasic.FileIO.FileSystem.CurrentDirectory = curDir
+            MsgBox("The original v3 data file could not be put back, the error was:  " + e1.Message + vbCrLf + _
+                   "the copy taken before the update is: " + newDbBackupFile, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, cnvMsg)
         End Try
         Return success
     End Function
@@ -793,6 +796,7 @@ Public Class dbMain
             ' An Integer value is stored as a DWORD and a String as a string value. Now.ToString
             ' uses the current culture's date format.
             I.SetValue(ValueName, Value)
+            I.Close()
         Catch e As Exception
         End Try
     End Sub

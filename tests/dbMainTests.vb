@@ -159,4 +159,27 @@ Public Class dbMainTests
                 form.Close()
             End Sub)
     End Sub
+
+    <Fact>
+    Sub RestoreThatFailsSaysSoAndKeepsTheCurrentDirectory()
+        UiThread.Run(
+            Sub()
+                MakeV3Database()
+                Execute("DROP TABLE cnvData;")
+                Dim leftover = Path.Combine(dataDir, "oldDB_Renamed.mxdb")
+                File.WriteAllText(leftover, "left from an earlier restore")
+                Dim startDir = Environment.CurrentDirectory
+                Try
+                    Dim form = ShowWithOldDb("cnvDB.mdb")
+                    Dim messages = UiThread.ClickAndReadBoxes(form.buttonStartConversion)
+
+                    Assert.StartsWith("The original v3 data file could not be put back", messages.Last())
+                    Assert.Contains(Path.Combine(backupDir, "cnvSQLDB.mxdb.update."), messages.Last())
+                    Assert.Equal(startDir, Environment.CurrentDirectory)
+                    form.Close()
+                Finally
+                    File.Delete(leftover)
+                End Try
+            End Sub)
+    End Sub
 End Class
