@@ -9,7 +9,6 @@ Public Class dbMain
     Dim KeyVal As String = "ActiveDx\C22"
     Dim h1 As String = "h1"
     Dim progressSize As Int32 = 0
-    Dim f As New Microsoft.VisualBasic.FileIO.FileSystem
     Dim newDbBackupFile As String = ""
     Dim haveOldDB As Boolean = False
     Dim cnvMsg As String = "Convecto DB Conversion"
@@ -28,7 +27,6 @@ Public Class dbMain
 
     Dim oldDbConn As New OleDbConnection()
     Dim oldTmpDS As New DataSet
-    Dim newTmpDS As New DataSet
     ''' <summary>
     ''' This is the order in which tables are cleared and filled and progress is stepped. Each name
     ''' is also queried in the old database with Select *, except that the two theme lookup tables
@@ -52,7 +50,6 @@ Public Class dbMain
         Dim connect As Boolean
         Dim msg As String
         Dim result As DialogResult
-        Dim oldDbLoc As String
         msg = "The Convecto version 3 database does not seem to exist at: " + cnv3_DataDB + " -- " + "cannot update."
         ' The new database must already exist. The old one can only be picked once the backup
         ' source is known to be there.
@@ -286,15 +283,12 @@ Public Class dbMain
         ' The table name is joined into the SQL unquoted, so it must be one of the fixed names
         ' from tblArray. On an error the DataSet is cleared of rows and returned instead of
         ' throwing.
-        Dim success As Boolean
         Dim sqlSelect = ("Select * From " & tbl)
         Dim tblDS As New DataSet
-        Dim result As String
         Try
 
             Dim da = New OleDbDataAdapter(sqlSelect, dbConn)
             da.Fill(tblDS, tbl)
-            success = tblDS.HasErrors
             da.Dispose()
         Catch e As Exception
             tblDS.Clear()
@@ -312,7 +306,6 @@ Public Class dbMain
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
         Dim sqlstr As String = ""
-        Dim newMsg As String = ""
         If clearDataTable("cnvData") Then
             Try
                 conn.Open()
@@ -367,7 +360,6 @@ Public Class dbMain
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
         Dim sqlstr As String = ""
-        Dim newMsg As String = ""
         ' SQLite table names are not case sensitive, so LookupData1 clears lookupData1.
         If clearDataTable("LookupData1") Then
             Try
@@ -413,7 +405,6 @@ Public Class dbMain
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
         Dim sqlstr As String = ""
-        Dim newMsg As String = ""
         If clearDataTable("lookupData2") Then
             Try
                 conn.Open()
@@ -452,7 +443,6 @@ Public Class dbMain
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
         Dim sqlstr As String = ""
-        Dim newMsg As String = ""
         If clearDataTable("sampleData") Then
             Try
                 conn.Open()
@@ -501,7 +491,6 @@ Public Class dbMain
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
         Dim sqlstr As String = ""
-        Dim newMsg As String = ""
         If clearDataTable("theme") Then
             Try
                 conn.Open()
@@ -552,7 +541,6 @@ Public Class dbMain
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
         Dim sqlstr As String = ""
-        Dim newMsg As String = ""
         If clearDataTable("themeColNames") Then
             Try
                 conn.Open()
@@ -603,7 +591,6 @@ Public Class dbMain
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
         Dim sqlstr As String = ""
-        Dim newMsg As String = ""
         If clearDataTable("themeLookup") Then
             Try
                 conn.Open()
@@ -642,7 +629,6 @@ Public Class dbMain
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
         Dim sqlstr As String = ""
-        Dim newMsg As String = ""
         If clearDataTable("themeLookup2") Then
             Try
                 conn.Open()
@@ -681,7 +667,6 @@ Public Class dbMain
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
         Dim sqlstr As String = ""
-        Dim newMsg As String = ""
         If clearDataTable("themeNotes") Then
             Try
                 conn.Open()
@@ -723,11 +708,9 @@ Public Class dbMain
     ''' </summary>
     Sub cleanUpSQLiteDB()
         'vaccumb the DB down removing the old field
-        Dim status As String
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
         Dim sqlstr As String = ""
-        Dim newMsg As String = ""
         Try
             conn.Open()
             Using conn
@@ -786,7 +769,6 @@ Public Class dbMain
                  ByVal ValueName As String, _
                  ByVal Value As Object)
         Dim I As RegistryKey
-        Dim key As String = ""
 
         Try
             ' The key is opened writable, and under LocalMachine this needs administrator rights.
