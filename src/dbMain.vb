@@ -768,17 +768,17 @@ Public Class dbMain
     Sub setKeyValue(ByVal ParentKey As RegistryKey, ByVal SubKey As String, _
                  ByVal ValueName As String, _
                  ByVal Value As Object)
-        Dim I As RegistryKey
+        Dim key As RegistryKey
 
         Try
             ' The key is opened writable, and under LocalMachine this needs administrator rights.
             ' OpenSubKey never creates the key, so values are written only if SubKey already
             ' exists. Any failure is ignored.
-            I = ParentKey.OpenSubKey(SubKey, True)
+            key = ParentKey.OpenSubKey(SubKey, True)
             ' An Integer value is stored as a DWORD and a String as a string value. Now.ToString
             ' uses the current culture's date format.
-            I.SetValue(ValueName, Value)
-            I.Close()
+            key.SetValue(ValueName, Value)
+            key.Close()
         Catch e As Exception
         End Try
     End Sub
