@@ -173,7 +173,7 @@ Public Class dbMain
                 ' Nine tables at 10 each give 10, 20 ... 90, which is the ProgressBar Maximum set
                 ' in the designer. The cap keeps Value from passing 90. progressSize is a field
                 ' and is never reset, so a second run starts the bar at 90.
-                If progressSize < 90 Then
+                If progressSize < ProgressBar.Maximum Then
                     progressSize += 10
                 End If
                 ProgressBar.Value = progressSize
