@@ -1,8 +1,5 @@
-Imports System.Data.SQLite
-Imports Microsoft.Win32
-
 ''' <summary>
-''' The jobs of dbMain, run through the form as a user runs them. They share the version 3
+''' These tests run dbMain through its form, as a user runs it. They share the version 3
 ''' database folder, so they stay in this one class and run one after another.
 ''' </summary>
 Public Class dbMainTests
