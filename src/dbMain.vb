@@ -710,7 +710,6 @@ Public Class dbMain
         'vaccumb the DB down removing the old field
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
-        Dim sqlstr As String = ""
         Try
             conn.Open()
             Using conn
@@ -737,7 +736,6 @@ Public Class dbMain
         Dim success As Boolean = False
         Dim cmd As New SQLiteCommand()
         Dim conn As New SQLiteConnection(newDbConnectionString)
-        Dim sqlstr As String = ""
         Try
             conn.Open()
             Using conn
